@@ -72,7 +72,7 @@ Public Class UpdaterTests
     End Function
 
     Private Sub _PressOK(ByVal sCaption As String)
-        _XDoTool("key --window " & _XDoTool("search --sync --name ""^" & sCaption & "$""") & " Return")
+        _XDoTool("key --window " & _XDoTool("search --sync --onlyvisible --name ""^" & sCaption & "$""") & " Return")
     End Sub
 
     Private Function _Path(ByVal sName As String) As String
@@ -82,7 +82,7 @@ Public Class UpdaterTests
     <Fact>
     Public Sub StartsAndEndsWithoutSettings()
         _StartUpdater()
-        _XDoTool("search --sync --name ""^E-Wallet System Updater$""")
+        _XDoTool("search --sync --onlyvisible --name ""^E-Wallet System Updater$""")
         _PressOK("Error!")
         Assert.True(prcUpdater.WaitForExit(30000))
     End Sub
