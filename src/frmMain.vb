@@ -105,11 +105,13 @@ Public Class frmMain
                     Else
                         MsgBox("Error getting settings file!", MsgBoxStyle.Critical, "Update Cancel!")
                         Application.Exit()
+                        Exit Sub
                     End If
                     dt = Nothing
                 Catch ex As Exception
                     MsgBox("Error: " & ex.Message & vbNewLine & "Error getting settings file!", MsgBoxStyle.Critical, "Update Cancel!")
                     Application.Exit()
+                    Exit Sub
                 End Try
                 If (Not Me.sServer = "") And (Not Me.sUsername = "") And (Not Me.sFileToDownload = "") Then
                     bwDownload.RunWorkerAsync()

@@ -58,9 +58,10 @@ Module modPubs
             Return False
         End If
         Try
+            sqlCon.Close()
             sqlCon = New SqlConnection
             sqlCon.ConnectionString = "Server='" & _ReadINI("Settings", "Server") & "';Database=" & _ReadINI("Settings", "DBName") & _
-            ";User Id=" & _ReadINI("Settings", "UID") & ";Password=" & _Decrypt(_ReadINI("Settings", "Password")) & "; Connection Timeout = 0;"
+            ";User Id=" & _ReadINI("Settings", "UID") & ";Password=" & _Decrypt(_ReadINI("Settings", "Password")) & "; Connection Timeout = 15;"
             sqlCon.Open()
             Return True
         Catch ex As Exception
@@ -77,6 +78,7 @@ Module modPubs
                 sqlDA.Fill(dtData)
             End Using
         Catch ex As Exception
+            Throw
         End Try
         Return dtData
 
