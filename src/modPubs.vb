@@ -96,13 +96,12 @@ Module modPubs
             Return False
         End Try
     End Function
-    Public Sub _CreateShortcut(ByVal sShotcutName As String, ByVal ExePath As String, ByVal ExeDir As String)
+    Public Sub _CreateShortcut(ByVal sShortcutName As String, ByVal ExePath As String, ByVal ExeDir As String)
         Dim WshShell As Object = CreateObject("WScript.Shell")
         Dim desktopPath As Object
         Dim objShortcut As Object
-        WshShell = CreateObject("WScript.Shell")
         desktopPath = WshShell.SpecialFolders("Desktop")
-        objShortcut = WshShell.CreateShortcut(desktopPath & "\" & sShotcutName & ".lnk")
+        objShortcut = WshShell.CreateShortcut(desktopPath & "\" & sShortcutName & ".lnk")
         objShortcut.TargetPath = WshShell.ExpandEnvironmentStrings(ExePath)
         objShortcut.WorkingDirectory = WshShell.ExpandEnvironmentStrings(ExeDir)
         objShortcut.WindowStyle = 4
