@@ -18,14 +18,12 @@ Module modPubs
     Dim iniFile As String = Application.StartupPath & "\Settings.ini"
     Dim sqlCon As New SqlConnection
     Public Sub _WriteINI(ByVal Section As String, ByVal ParamName As String, ByVal ParamVal As String)
-        Dim result As Integer
-        result = WritePrivateProfileString(Section, ParamName, ParamVal, iniFile)
+        WritePrivateProfileString(Section, ParamName, ParamVal, iniFile)
     End Sub
 
     Public Function _ReadINI(ByVal Section As String, ByVal ParamName As String) As String
-        Dim retValue As String, strDefault As String
+        Dim retValue As String
         retValue = Space(1024)
-        strDefault = ""
         GetPrivateProfileString(Section, ParamName, "", retValue, Len(retValue), iniFile)
         Return retValue.Trim().Replace(vbNullChar, "")
     End Function
